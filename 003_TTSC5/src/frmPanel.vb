@@ -169,6 +169,121 @@ Imports SpeechLib, Microsoft.Win32
         AddHandler Load, AddressOf frmPanel_Load
     End Sub
 
+    ''' <summary>
+    ''' Starts the panel: the engines and their lists, the tray menu, every stored setting and the
+    ''' skins, with the splash shown; Starter_Tick finishes the start.
+    ''' </summary>
+    Private Sub frmPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim strApp As String = Reflection.Assembly.GetExecutingAssembly.GetName.Name
+        Try
+            Me.Enabled = False
+            lblSplash.Visible = True
+            Application.DoEvents()
+            Me.Left = CInt(GetSetting(strApp, "Settings", "Left", CStr(Me.Left)))
+            Me.Top = CInt(GetSetting(strApp, "Settings", "Top", CStr(Me.Top)))
+
+            ' The add-in reads both paths: Bookmarks.xsd lies beside the program, which it starts.
+            SaveSetting(strApp, "Settings", "AssemblyPath", Application.StartupPath)
+            SaveSetting(strApp, "Settings", "AssemblyExePath", Application.ExecutablePath)
+            ' Word loads the add-in at its start only with LoadBehavior 3; otherwise a feature
+            ' switched on here works from Word's next start.
+            Dim reg As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\\Microsoft\\Office\\Word\\Addins\\TTSCStarter.Connect")
+            blnWordRestartRequired = reg Is Nothing OrElse CInt(reg.GetValue("LoadBehavior", 0)) <> 3
+            If Not reg Is Nothing Then reg.Close()
+
+            blnHide = CBool(GetSetting(strApp, "Settings", "StartMinimized", "False"))
+            blnMaximize = CBool(GetSetting(strApp, "Settings", "MaximizeWord", "True"))
+            blnUseSAPI4 = CBool(GetSetting(strApp, "Settings", "UseSAPI4", "False"))
+            blnHideWaving = CBool(GetSetting(strApp, "Settings", "HideWaving", "False"))
+            chkKeepTrack.Checked = CBool(GetSetting(strApp, "Settings", "KeepTrack", "True"))
+            chkFromCursor.Checked = CBool(GetSetting(strApp, "Settings", "ReadFromCursor", "False"))
+            chkAutoScroll.Checked = CBool(GetSetting(strApp, "Settings", "AutoScroll", "True"))
+            chkAllowXML.Checked = CBool(GetSetting(strApp, "Settings", "AllowXML", "False"))
+            chkSayPunc.Checked = CBool(GetSetting(strApp, "Settings", "SayPunctuation", "False"))
+            nudSkipSent.Value = CDec(GetSetting(strApp, "Settings", "Skip", "1"))
+            chkAutoStart.Checked = CBool(GetSetting(strApp, "Settings", "AutoLoadUnload", "False"))
+            chkBookmarks.Checked = CBool(GetSetting(strApp, "Settings", "Bookmarks", "True"))
+            chkBookmarks.Text = " Закладки (∆T=" & GetSetting(strApp, "Settings", "BookmarksDeltaTime", "30") & ")"
+            m_speakFlags = SpeechVoiceSpeakFlags.SVSFlagsAsync Or _
+                CType(IIf(chkAllowXML.Checked, SpeechVoiceSpeakFlags.SVSFIsXML, SpeechVoiceSpeakFlags.SVSFIsNotXML), SpeechVoiceSpeakFlags)
+            m_speakFlags = SetOrClearFlag(chkSayPunc.CheckState, m_speakFlags, SpeechVoiceSpeakFlags.SVSFNLPSpeakPunc)
+
+            SAPI5_Start()
+            If blnUseSAPI4 Then SAPI4_Start()
+
+            'Меню значка в области уведомлений
+            Dim strMenu() As String = {"Прочитать всё", "Прочитать выделенное", "Показать панель", "Пропустить", _
+                                       "Пауза", "Стоп", "Настройки", "О программе", "Выход"}
+            Dim ehMenu() As EventHandler = {AddressOf btnSayAll_Click, AddressOf btnSaySel_Click, AddressOf ShowPanel, _
+                                            AddressOf btnSkip_Click, AddressOf btnPause_Click, AddressOf btnStop_Click, _
+                                            AddressOf btnSettings_Click, AddressOf btnAbout_Click, AddressOf btnQuit_Click}
+            Notify.ContextMenu = New ContextMenu
+            Dim intI As Integer
+            For intI = 0 To 8
+                mnuItms(intI) = New MenuItem(strMenu(intI), ehMenu(intI))
+                Notify.ContextMenu.MenuItems.Add(mnuItms(intI))
+            Next intI
+            Notify.Icon = NotifyIcon.Icon
+            Notify.Text = strApp
+
+            ListSkins()
+            Starter.Enabled = True
+        Catch ex As Exception
+            ErrorHandler(ex, "Ошибка запуска программы")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Creates the SAPI 5 voice and fills its lists in GetVoices and GetAudioOutputs order; the
+    ''' stored voice, format and device are chosen through their combo handlers.
+    ''' </summary>
+    Private Sub SAPI5_Start()
+        Dim strApp As String = Reflection.Assembly.GetExecutingAssembly.GetName.Name
+        Voice = New SpVoice
+        AddHandler Voice.StartStream, AddressOf Voice_StartStream
+        AddHandler Voice.EndStream, AddressOf Voice_EndStream
+        AddHandler Voice.Word, AddressOf Voice_Word
+        AddHandler Voice.VoiceChange, AddressOf Voice_VoiceChange
+        Dim intI As Integer
+        For intI = 0 To Voice.GetVoices("", "").Count - 1
+            cbSAPI5.Items.Add(Voice.GetVoices("", "").Item(intI).GetDescription(0))
+        Next intI
+        AddItemToFmtCB()
+        ' The format comes before the device: the device handler applies the chosen format.
+        cbFormat.SelectedIndex = CInt(GetSetting(strApp, "Settings", "AudioOutputStream", "18"))
+        If Voice.GetAudioOutputs("", "").Count = 0 Then
+            cbOutput.Items.Add(strNoAudioOutput)
+        Else
+            For intI = 0 To Voice.GetAudioOutputs("", "").Count - 1
+                cbOutput.Items.Add(Voice.GetAudioOutputs("", "").Item(intI).GetDescription(0))
+            Next intI
+            cbOutput.SelectedIndex = CInt(GetSetting(strApp, "Settings", "AudioOutputDevice", "0"))
+        End If
+        cbSAPI5.SelectedIndex = CInt(GetSetting(strApp, "Settings", "Voice", "0"))
+        trbRate.Value = CInt(GetSetting(strApp, "Settings", "Rate", CStr(0)))
+        Voice.Rate = trbRate.Value
+        trbVolume.Value = CInt(GetSetting(strApp, "Settings", "Volume", CStr(100)))
+        Voice.Volume = trbVolume.Value
+    End Sub
+
+    ''' <summary>
+    ''' Creates the SAPI 4 engine, lists its engines and selects the stored one; with no engine the
+    ''' panel stays with SAPI 5.
+    ''' </summary>
+    Private Sub SAPI4_Start()
+        V4 = New DirectSS.DirectSS
+        AddHandler V4.AudioStart, AddressOf SAPI4_Voice_Start
+        AddHandler V4.AudioStop, AddressOf SAPI4_Voice_Stop
+        AddHandler V4.WordPosition, AddressOf SAPI4_WordRead
+        Dim intI As Integer
+        For intI = 1 To V4.CountEngines
+            cbSAPI4.Items.Add(V4.ModeName(intI))
+        Next intI
+        If cbSAPI4.Items.Count = 0 Then Exit Sub
+        blnSAPI4Present = True
+        cbSAPI4.SelectedIndex = CInt(GetSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "SAPI4Voice", "0"))
+    End Sub
+
 
     Private Sub btnQuit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnQuit.Click
         'Выход из программы
@@ -496,14 +611,14 @@ Imports SpeechLib, Microsoft.Win32
 
     Private Sub AddFmts(ByRef strName As String, ByVal fmt As SpeechLib.SpeechAudioFormatType)
 
-        intIndex += 1
         Me.cbFormat.BeginUpdate()
         Me.cbFormat.Items.Add(strName)
 
-        ' intIndex is raised before the store, so the first format lands in strFormat(1) and this
-        ' method never writes slot 0. The upper bound of 36 fits exactly the 36 calls in
-        ' AddItemToFmtCB; a 37th call would run past the array.
+        ' intIndex is raised after the store, so strFormat(i) holds the format of combo item i, as
+        ' cbFormat_SelectedIndexChanged and btnSaveToWave_Click read it. The 36 calls in
+        ' AddItemToFmtCB fill slots 0 to 35.
         strFormat(intIndex) = fmt
+        intIndex += 1
         Me.cbFormat.EndUpdate()
     End Sub
 
