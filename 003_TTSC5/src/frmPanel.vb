@@ -176,7 +176,8 @@ Imports SpeechLib, Microsoft.Win32
     Private Sub frmPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strApp As String = Reflection.Assembly.GetExecutingAssembly.GetName.Name
         Try
-            Me.Enabled = False
+            ' The splash covers the buttons until Starter_Tick. The form is not disabled meanwhile:
+            ' under Mono a form enabled again passes no clicks to its controls.
             lblSplash.Visible = True
             Application.DoEvents()
             Me.Left = CInt(GetSetting(strApp, "Settings", "Left", CStr(Me.Left)))

@@ -139,6 +139,7 @@ Namespace Microsoft.Office.Interop.Word
             Dim doc As New Document(_app, System.IO.Path.GetFullPath(FileName))
             _app.List.Add(doc)
             doc.Window.Form.Show()
+            doc.Window.Box.Select(0, 0)
             _app.OnOpen(doc)
             Return doc
         End Function
@@ -208,7 +209,9 @@ Namespace Microsoft.Office.Interop.Word
 
         Friend Sub New(ByVal caption As String, ByVal text As String)
             Form.Text = caption
-            Form.Size = New System.Drawing.Size(640, 480)
+            Form.Size = New System.Drawing.Size(640, 400)
+            Form.StartPosition = FormStartPosition.Manual
+            Form.Location = New System.Drawing.Point(0, 340)
             Box.Multiline = True
             Box.ScrollBars = ScrollBars.Vertical
             Box.HideSelection = False
@@ -242,14 +245,19 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     ''' <summary>
-    ''' The selection of a document, kept in its window's text box: Start and End are clamped to the
-    ''' text, moving Start past End moves End with it, and setting End before Start moves Start.
+    ''' The selection of a document, shown in its window's text box: Start and End are clamped to the
+    ''' text, moving Start past End moves End with it, and setting End before Start moves Start. A
+    ''' selection that the user makes in the window becomes the document's.
     ''' </summary>
     Public Class Selection
         Private ReadOnly _box As TextBox
+        Private _start, _end As Integer
 
         Friend Sub New(ByVal box As TextBox)
             _box = box
+            AddHandler box.MouseUp, Sub() Pull()
+            AddHandler box.KeyUp, Sub() Pull()
+            AddHandler box.TextChanged, Sub() Pull()
         End Sub
 
         Private ReadOnly Property DocText As String
@@ -264,31 +272,38 @@ Namespace Microsoft.Office.Interop.Word
         End Function
 
         Private Function ToDoc(ByVal pos As Integer) As Integer
+            pos = Math.Min(pos, _box.Text.Length)
             Return pos - _box.Text.Substring(0, pos).Split(vbLf(0)).Length + 1
         End Function
 
+        ' Mono's text box may report a selection that runs past its text, so both ends are clamped.
+        Private Sub Pull()
+            _start = ToDoc(_box.SelectionStart)
+            _end = Math.Max(_start, ToDoc(_box.SelectionStart + _box.SelectionLength))
+        End Sub
+
         Private Sub Place(ByVal s As Integer, ByVal e As Integer)
             Dim length As Integer = DocText.Length
-            s = Math.Max(0, Math.Min(s, length))
-            e = Math.Max(0, Math.Min(e, length))
-            _box.Select(ToBox(s), ToBox(e) - ToBox(s))
+            _start = Math.Max(0, Math.Min(s, length))
+            _end = Math.Max(0, Math.Min(e, length))
+            _box.Select(ToBox(_start), ToBox(_end) - ToBox(_start))
         End Sub
 
         Public Property Start As Integer
             Get
-                Return ToDoc(_box.SelectionStart)
+                Return _start
             End Get
             Set(ByVal value As Integer)
-                Place(value, Math.Max(value, [End]))
+                Place(value, Math.Max(value, _end))
             End Set
         End Property
 
         Public Property [End] As Integer
             Get
-                Return ToDoc(_box.SelectionStart + _box.SelectionLength)
+                Return _end
             End Get
             Set(ByVal value As Integer)
-                Place(Math.Min(Start, value), value)
+                Place(Math.Min(_start, value), value)
             End Set
         End Property
 
