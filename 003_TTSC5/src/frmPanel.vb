@@ -1850,6 +1850,8 @@ Imports SpeechLib, Microsoft.Win32
                     'Код для работы шкурок
                     Me.Hide()
                     Me.FormBorderStyle = FormBorderStyle.None
+                    ' Image.FromFile takes no backslash under Mono.
+                    strSkinPath = strSkinPath.Replace("\"c, IO.Path.DirectorySeparatorChar)
 
                     Dim ds As New DataSet
                     ds.Clear()
@@ -2331,6 +2333,8 @@ Imports SpeechLib, Microsoft.Win32
             cbSkins.Items.Add("Без шкурки")
             cbSkins.SelectedIndex = 0
             strCustomSkinsDir = Application.StartupPath & "\Skins\"
+            ' Mono hands back folder names in its own separator's terms.
+            strCustomSkinsDir = strCustomSkinsDir.Replace("\"c, IO.Path.DirectorySeparatorChar)
             ' Without a Skins folder, GetDirectories throws; the Catch keeps only the no-skin
             ' entry and disables the combo.
             strItems = System.IO.Directory.GetDirectories(strCustomSkinsDir)

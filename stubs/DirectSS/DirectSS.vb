@@ -25,7 +25,9 @@ Namespace DirectSS
             Return _voice.GetVoices().Item(n - 1).GetDescription() & " (SAPI 4)"
         End Function
 
+        ''' <summary>Switching the engine stops what it speaks.</summary>
         Public Sub [Select](ByVal n As Integer)
+            AudioReset()
             _voice.Voice = _voice.GetVoices().Item(n - 1)
         End Sub
 

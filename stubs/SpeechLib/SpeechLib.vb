@@ -370,12 +370,12 @@ Namespace SpeechLib
 
         ''' <summary>Waits until the paced clock reaches the time; False when the stream is purged or skipped.</summary>
         Private Function WaitUntil(ByVal clock As Stopwatch, ByVal seconds As Double, ByVal generation As Integer) As Boolean
-            Do While clock.Elapsed.TotalSeconds < seconds
+            Do
                 If generation <> _generation OrElse _skip > 0 Then Return False
+                If clock.Elapsed.TotalSeconds >= seconds Then Return True
                 If _paused Then clock.Stop() Else clock.Start()
                 Thread.Sleep(10)
             Loop
-            Return True
         End Function
 
         Private Sub RunStream(ByVal number As Integer, ByVal text As String, ByVal flags As SpeechVoiceSpeakFlags, ByVal generation As Integer,
