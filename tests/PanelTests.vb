@@ -406,6 +406,23 @@ Public Class PanelTests
     End Sub
 
     <Fact>
+    Public Sub Quit_EndsTheProgram()
+        SaveSetting(App, "Settings", "Left", "0")
+        SaveSetting(App, "Settings", "Top", "0")
+        Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(Application.StartupPath, App & ".exe") & """") With {.UseShellExecute = False}
+        info.EnvironmentVariables("WORD_DOCUMENT") = Run(Function() Doc("One.").FullName)
+        Using program As Diagnostics.Process = Diagnostics.Process.Start(info)
+            ' The splash covers the buttons until the panel has started; then the click meets Quit.
+            Dim clicks As Integer = 0
+            Do Until program.WaitForExit(2000) OrElse clicks = 20
+                Diagnostics.Process.Start("xdotool", "mousemove 424 14 click 1").WaitForExit()
+                clicks += 1
+            Loop
+            Assert.True(program.HasExited)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RightClickOptions_AskAndStore()
         Doc("One.")
         Start()
