@@ -20,11 +20,11 @@ Public Class PanelTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If panel Is Nothing Then Exit Sub
-        Run(Sub()
-                If CBool(Field(panel, "blnSpeaking")) Then panel.btnStop.PerformClick()
-                panel.Dispose()
-            End Sub)
-        Threading.Thread.Sleep(300)
+        ' The end of a stopped stream still reaches the panel: it must find it there.
+        Run(Sub() If Speaking() Then panel.btnStop.PerformClick())
+        Wait(Function() Not Speaking(), 10)
+        Threading.Thread.Sleep(500)
+        Run(Sub() panel.Dispose())
     End Sub
 
     Private Function Start() As frmPanel
@@ -104,7 +104,7 @@ Public Class PanelTests
         Assert.Equal({"Four", "five"}, WordsUntilSilent())
 
         ' A document of more than 100000 characters is read in chunks: one more is asked for.
-        Doc(String.Join(" ", Enumerable.Repeat("word", 30000)))
+        Doc(String.Join(" ", Enumerable.Repeat("Word.", 20000)))
         Run(Sub() Selection.Start = 0)
         Run(Sub() panel.btnSayAll.PerformClick())
         Assert.True(CBool(Field(panel, "blnGoOn")))
