@@ -94,6 +94,17 @@ Public Class PanelTests
     End Sub
 
     <Fact>
+    Public Sub SayAll_WithSapi4MarksAWordFromEachPosition()
+        SaveSetting(App, "Settings", "UseSAPI4", "True")
+        SaveSetting(App, "Settings", "UseSAPI5", "False")
+        Doc("One two three.")
+        Start()
+        Run(Sub() panel.btnSayAll.PerformClick())
+        Wait(AddressOf Speaking)
+        Assert.Equal({"One ", "two ", "three"}, WordsUntilSilent())
+    End Sub
+
+    <Fact>
     Public Sub SayAll_FromTheCursorAndInChunks()
         SaveSetting(App, "Settings", "ReadFromCursor", "True")
         Doc("One two three. Four five.")
