@@ -21,7 +21,7 @@ Public Class PanelTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If panel Is Nothing Then Exit Sub
         ' The end of a stopped stream still reaches the panel: it must find it there.
-        Run(Sub() If Speaking() Then panel.btnStop.PerformClick())
+        Run(Sub() Raise(panel, "btnStop_Click", panel.btnStop, EventArgs.Empty))
         Wait(Function() Not Speaking(), 10)
         Threading.Thread.Sleep(500)
         Run(Sub() panel.Dispose())

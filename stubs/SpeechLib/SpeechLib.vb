@@ -233,8 +233,8 @@ Namespace SpeechLib
             File.WriteAllLines(LexiconFile, lines.Select(Function(l) String.Join(ControlChars.Tab, l)))
         End Sub
 
-        Friend Function Lookup(ByVal word As String, ByVal langId As Integer) As String
-            Dim hit As String() = LexiconLines().FindLast(Function(l) String.Equals(l(0), word, StringComparison.OrdinalIgnoreCase) AndAlso l(1) = CStr(langId))
+        Friend Function Lookup(ByVal word As String, ByVal langId As Integer, Optional ByVal lines As List(Of String()) = Nothing) As String
+            Dim hit As String() = If(lines, LexiconLines()).FindLast(Function(l) String.Equals(l(0), word, StringComparison.OrdinalIgnoreCase) AndAlso l(1) = CStr(langId))
             Return If(hit Is Nothing, Nothing, hit(3))
         End Function
     End Module
@@ -321,6 +321,7 @@ Namespace SpeechLib
             Dim xml As Boolean = (flags And SpeechVoiceSpeakFlags.SVSFIsXML) <> 0 OrElse
                 ((flags And SpeechVoiceSpeakFlags.SVSFIsNotXML) = 0 AndAlso text.TrimStart().StartsWith("<"))
             Dim result As New List(Of List(Of Piece)) From {New List(Of Piece)}
+            Dim lexicon As List(Of String()) = Engine.LexiconLines()
             For Each m As Match In Regex.Matches(text, If(xml, "<[^>]*>|", "") & "[\p{L}\p{N}]+(?:['-][\p{L}\p{N}]+)*|[.!?]+|[\r\n]+|\S")
                 Dim current As List(Of Piece) = result(result.Count - 1)
                 Dim pron As Match = Regex.Match(m.Value, "^<PRON\s+SYM\s*=\s*""([^""]*)""", RegexOptions.IgnoreCase)
@@ -329,7 +330,7 @@ Namespace SpeechLib
                 ElseIf xml AndAlso m.Value.StartsWith("<") Then
                     Continue For
                 ElseIf Char.IsLetterOrDigit(m.Value(0)) Then
-                    Dim lex As String = Engine.Lookup(m.Value, voice.LangId)
+                    Dim lex As String = Engine.Lookup(m.Value, voice.LangId, lexicon)
                     current.Add(New Piece With {.Pos = m.Index, .Length = m.Length, .Input = If(lex Is Nothing, m.Value, Engine.PhonemeInput(lex))})
                 Else
                     ' Punctuation is spoken with the words around it; a sentence ends at . ! ? or a line end.
