@@ -421,7 +421,7 @@ Public Class PanelTests
         SaveSetting(App, "Settings", "Left", "0")
         SaveSetting(App, "Settings", "Top", "0")
         Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(Application.StartupPath, App & ".exe") & """") With {.UseShellExecute = False}
-        info.EnvironmentVariables("WORD_DOCUMENT") = Run(Function() Doc("One.").FullName)
+        info.EnvironmentVariables("WORD_DOCUMENT") = Doc("One.").FullName
         Using program As Diagnostics.Process = Diagnostics.Process.Start(info)
             ' The splash covers the buttons until the panel has started; then the click meets Quit.
             Dim clicks As Integer = 0

@@ -187,8 +187,6 @@ Namespace SpeechLib
 
         ''' <summary>espeak-ng's phonemes of a word, SAPI style: phones split by spaces, 1 or 2 after a stressed phone.</summary>
         Friend Function WordPhones(ByVal word As String, ByVal voice As SpObjectToken) As String
-            Dim lex As String = Lookup(word, voice.LangId)
-            If lex IsNot Nothing Then Return lex
             Dim input As String = TextFile(word)
             Dim output As String = Run("espeak-ng", "-q -x --sep="" "" -v " & voice.Language & " -f " & Quote(input))
             File.Delete(input)
@@ -233,8 +231,8 @@ Namespace SpeechLib
             File.WriteAllLines(LexiconFile, lines.Select(Function(l) String.Join(ControlChars.Tab, l)))
         End Sub
 
-        Friend Function Lookup(ByVal word As String, ByVal langId As Integer, Optional ByVal lines As List(Of String()) = Nothing) As String
-            Dim hit As String() = If(lines, LexiconLines()).FindLast(Function(l) String.Equals(l(0), word, StringComparison.OrdinalIgnoreCase) AndAlso l(1) = CStr(langId))
+        Friend Function Lookup(ByVal word As String, ByVal langId As Integer, ByVal lines As List(Of String())) As String
+            Dim hit As String() = lines.FindLast(Function(l) String.Equals(l(0), word, StringComparison.OrdinalIgnoreCase) AndAlso l(1) = CStr(langId))
             Return If(hit Is Nothing, Nothing, hit(3))
         End Function
     End Module
@@ -331,7 +329,7 @@ Namespace SpeechLib
                     Continue For
                 ElseIf Char.IsLetterOrDigit(m.Value(0)) Then
                     Dim lex As String = Engine.Lookup(m.Value, voice.LangId, lexicon)
-                    current.Add(New Piece With {.Pos = m.Index, .Length = m.Length, .Input = If(lex Is Nothing, m.Value, Engine.PhonemeInput(lex))})
+                    current.Add(New Piece With {.Pos = m.Index, .Length = m.Length, .Input = If(lex Is Nothing, m.Value, Engine.PhonemeInput(lex)), .Phones = lex})
                 Else
                     ' Punctuation is spoken with the words around it; a sentence ends at . ! ? or a line end.
                     current.Add(New Piece With {.Pos = m.Index, .Input = m.Value.Trim()})
@@ -346,7 +344,7 @@ Namespace SpeechLib
             If context Is Nothing Then action() Else context.Post(Sub(state) action(), Nothing)
         End Sub
 
-        ''' <summary>Raises Word for a word, and Phoneme for its phones when someone listens.</summary>
+        ''' <summary>Raises Word for a word, and Phoneme for its phones (the lexicon's, the PRON tag's or espeak-ng's) when someone listens.</summary>
         Private Sub RaiseWord(ByVal number As Integer, ByVal piece As Piece, ByVal voice As SpObjectToken, ByVal context As SynchronizationContext, ByVal phones As List(Of String))
             If piece.Length = 0 Then Exit Sub
             Post(context, Sub() RaiseEvent Word(number, 0, piece.Pos, piece.Length))
@@ -364,7 +362,8 @@ Namespace SpeechLib
                 If i + 1 < phones.Count AndAlso phones(i + 1) = "1" Then feature = SpeechVisemeFeature.SVF_Stressed
                 If i + 1 < phones.Count AndAlso phones(i + 1) = "2" Then feature = SpeechVisemeFeature.SVF_Emphasis
                 Dim current As Short = Engine.PhoneId(phones(i))
-                Dim following As Short = If(phones.Skip(i + 1).Any(Function(p) p <> "1" AndAlso p <> "2"), Engine.PhoneId(phones.Skip(i + 1).First(Function(p) p <> "1" AndAlso p <> "2")), 0S)
+                Dim nextPhone As String = phones.Skip(i + 1).FirstOrDefault(Function(p) p <> "1" AndAlso p <> "2")
+                Dim following As Short = If(nextPhone Is Nothing, 0S, Engine.PhoneId(nextPhone))
                 Post(context, Sub() RaiseEvent Phoneme(number, 0, 80, following, feature, current))
             Next
         End Sub
