@@ -22,7 +22,7 @@ Public Class AddInTests
 
     Private Function File(ByVal name As String) As String
         Dim path As String = IO.Path.Combine(Folder, name)
-        IO.File.WriteAllText(path, "One two three four five six seven eight nine ten eleven twelve.")
+        IO.File.WriteAllText(path, "One two three four five six." & vbLf & "Seven eight nine ten eleven twelve.")
         Return path
     End Function
 
@@ -91,10 +91,11 @@ Public Class AddInTests
     <Fact>
     Public Sub DocumentOpen_RestoresTheStoredCursorPosition()
         Dim document As String = File("doc.txt")
-        Seed({document, 20, Now.AddDays(-5)})
+        Seed({document, 35, Now.AddDays(-5)})
         Host(Sub() Threading.Thread.Sleep(1000), Nothing, document)
+        ' The cursor goes to the start of the stored position's line (the second, from 29).
         Dim row As DataRow = Bookmarks().Rows(0)
-        Assert.Equal(20, CInt(row("CursorPosition")))
+        Assert.Equal(29, CInt(row("CursorPosition")))
         Assert.Equal(Today, CDate(row("LastOpen")).Date)
     End Sub
 

@@ -91,6 +91,16 @@ Public Class PanelTests
         Dim words As List(Of String) = WordsUntilSilent()
         Assert.Equal({"One", "two", "three", "Four", "five"}, words)
         Run(Sub() Assert.True(panel.btnSayAll.Enabled))
+
+        ' A document of more than 100000 characters: when the first chunk's stream ends, the next
+        ' chunk starts where the first one ended.
+        Doc(String.Join(" ", Enumerable.Repeat("Word.", 20000)))
+        Run(Sub() panel.btnSayAll.PerformClick())
+        Wait(AddressOf Speaking)
+        Run(Sub() CType(Field(panel, "Voice"), SpeechLib.SpVoice).Speak(Nothing, SpeechLib.SpeechVoiceSpeakFlags.SVSFPurgeBeforeSpeak))
+        Wait(Function() Not CBool(Field(panel, "blnGoOn")), 10)
+        Assert.Equal(100000, CInt(Field(panel, "dblSelectionStart")))
+        Assert.Equal(19999, CStr(Field(panel, "strMainText")).Length)
     End Sub
 
     <Fact>

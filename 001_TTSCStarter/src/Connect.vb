@@ -137,9 +137,8 @@ Partial Public Class Connect
         If Not InStr(docDoc.FullName, ".") = 0 And LCase(Microsoft.VisualBasic.Mid(docDoc.FullName, docDoc.FullName.Length - 3, 3)) = "dot" Then Exit Sub
         Dim exp As System.Exception
         Try
-            ' This tests the active document, before docDoc is activated. A position is stored
-            ' only when that document has no unsaved changes.
-            If WordGlobal_definst.ActiveDocument.Saved = False Then Exit Sub
+            ' A position is stored only when the document has no unsaved changes.
+            If docDoc.Saved = False Then Exit Sub
             ' A document that has never been saved has an empty Path, and its name is not a
             ' stable key.
             If docDoc.Path = "" Then Exit Sub
@@ -203,7 +202,7 @@ Partial Public Class Connect
                         docDoc.Activate()
                         WordGlobal_definst.Selection.Start = _
                             CInt(bmrBookmarkRow("CursorPosition"))
-                        WordGlobal_definst.Selection.GoTo(Word.WdUnits.wdLine)
+                        WordGlobal_definst.Selection.GoTo(Word.WdGoToItem.wdGoToLine, Word.WdGoToDirection.wdGoToRelative, 0)
                         Exit Sub
                     End If
                 Next bmrBookmarkRow

@@ -29,11 +29,14 @@ Public Class frmAbout
     Private Sub btnHelp_Click(ByVal sender As System.Object, _
                               ByVal e As System.EventArgs) Handles btnHelp.Click
         Application.DoEvents()
-        ' Expects the help file beside the executable; with no Try here, a failure to start it
-        ' escapes this handler.
+        ' Expects the help file beside the executable; a failure to open it is reported here.
         Dim psi As New ProcessStartInfo(Application.StartupPath & "\ttsc.chm")
         psi.WindowStyle = ProcessWindowStyle.Maximized
-        Process.Start(psi)
+        Try
+            Process.Start(psi)
+        Catch ex As Exception
+            MsgBox("Ошибка открытия справки" & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Critical, )
+        End Try
         Application.DoEvents()
         ' Closes at once, skipping the fade-out.
         Me.Close()

@@ -1026,7 +1026,7 @@ Imports SpeechLib, Microsoft.Win32
         If blnGoOn Then
             ' This reruns the whole SayAll path, including the read from Word. With chkFromCursor
             ' on, the next chunk starts wherever the selection stands at that moment; with it off,
-            ' it starts at the document start.
+            ' it starts where the previous chunk ended.
             btnSayAll_Click(btnSayAll, System.EventArgs.Empty)
         End If
 
@@ -1088,9 +1088,12 @@ Imports SpeechLib, Microsoft.Win32
             strCurDoc = WordGlobal_definst.ActiveDocument.FullName
             If chkFromCursor.Checked Then
                 dblSelectionStart = WordGlobal_definst.Selection.Start
+            ElseIf blnGoOn Then
+                ' A further chunk starts where the previous one ended.
+                dblSelectionStart += strMainText.Length
+                WordGlobal_definst.Selection.Start = dblSelectionStart
             Else
-                ' With reading from the cursor off, reading always starts at the top of the
-                ' document.
+                ' With reading from the cursor off, reading starts at the top of the document.
                 WordGlobal_definst.Selection.Start = 0
                 dblSelectionStart = 0
             End If
@@ -1420,7 +1423,11 @@ Imports SpeechLib, Microsoft.Win32
         ' The help file is looked for next to the executable.
         Dim startInfo As New ProcessStartInfo(Application.StartupPath & "\" & "ttsc.chm")
         startInfo.WindowStyle = ProcessWindowStyle.Maximized
-        Process.Start(startInfo)
+        Try
+            Process.Start(startInfo)
+        Catch ex As Exception
+            MsgBox("Ошибка открытия справки" & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Critical, )
+        End Try
         Application.DoEvents()
     End Sub
 

@@ -8,6 +8,8 @@ Public NotInheritable Class Process
     Public Shared Function Start(ByVal startInfo As ProcessStartInfo) As System.Diagnostics.Process
         ' A path comes in Windows' terms; a link (http:, mailto:) as it is.
         Dim file As String = If(startInfo.FileName.Contains(":"), startInfo.FileName, startInfo.FileName.Replace("\"c, "/"c))
+        ' As with the shell, a file that isn't there fails (error 2, file not found).
+        If Not file.Contains(":") AndAlso Not IO.File.Exists(file) Then Throw New System.ComponentModel.Win32Exception(2)
         Return System.Diagnostics.Process.Start(New ProcessStartInfo("xdg-open", """" & file & """") With {.UseShellExecute = False})
     End Function
 

@@ -20,6 +20,14 @@ Namespace Microsoft.Office.Interop.Word
         wdExtend = 1
     End Enum
 
+    Public Enum WdGoToItem
+        wdGoToLine = 3
+    End Enum
+
+    Public Enum WdGoToDirection
+        wdGoToRelative = 2
+    End Enum
+
     ''' <summary>Word's global object: every member acts on the process's one application.</summary>
     Public Class [Global]
         Public ReadOnly Property Application As Application
@@ -313,8 +321,16 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        ''' <summary>Scrolls the selection into view.</summary>
-        Public Sub [GoTo](Optional ByVal What As Object = Nothing)
+        ''' <summary>
+        ''' To a line, as it is called (relative, Count 0): collapses to the start of the selection's
+        ''' line, a line being a paragraph here. The documents here hold no other items (endnotes and
+        ''' such), so for those the selection stays. Then scrolls the selection into view.
+        ''' </summary>
+        Public Sub [GoTo](Optional ByVal What As Object = Nothing, Optional ByVal Which As Object = Nothing, Optional ByVal Count As Object = Nothing)
+            If TypeOf What Is WdGoToItem AndAlso CType(What, WdGoToItem) = WdGoToItem.wdGoToLine Then
+                Dim lineStart As Integer = DocText.Substring(0, _start).LastIndexOf(vbCr) + 1
+                Place(lineStart, lineStart)
+            End If
             _box.ScrollToCaret()
         End Sub
 
