@@ -33,7 +33,8 @@ Public Class PanelTests
                         f.Show()
                         Return f
                     End Function)
-        Wait(Function() CBool(Field(panel, "blnWorking")))
+        ' The start ends when the splash is gone: until then its DoEvents may run the test's calls.
+        Wait(Function() panel.lblSplash.IsDisposed)
         Return panel
     End Function
 
