@@ -389,11 +389,11 @@ Public Class PanelTests
         Doc("One.")
         Start()
         Answers.Enqueue("50")
-        Run(Sub() Raise(panel, "frmMain_MouseDown", panel, Mouse(MouseButtons.Right)))
+        Run(Sub() Raise(panel, "frmPanel_MouseDown", panel, Mouse(MouseButtons.Right)))
         Run(Sub() Assert.Equal(0.5, panel.Opacity, 2))
         Assert.Equal("0.5", GetSetting(App, "Settings", "Opacity"))
         Answers.Enqueue("10")
-        Run(Sub() Raise(panel, "frmMain_MouseDown", panel, Mouse(MouseButtons.Right)))
+        Run(Sub() Raise(panel, "frmPanel_MouseDown", panel, Mouse(MouseButtons.Right)))
         Run(Sub() Assert.Equal(0.3, panel.Opacity, 2))
     End Sub
 

@@ -376,19 +376,15 @@ Imports SpeechLib, Microsoft.Win32
         End Try
     End Sub
 
-    Private Sub frmMain_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
-        Dim Button As System.Windows.Forms.MouseButtons = eventArgs.Button
-        Dim x As Single = eventArgs.X
-        Dim y As Single = eventArgs.Y
-
-        Select Case Button
+    Private Sub frmPanel_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+        Select Case eventArgs.Button
             Case MouseButtons.Left
                 Try
                     'Это позволяет перетаскивать панель мышью
                     ReleaseCapture()
                     ' Left and Top are stored after the drag message, so the registry holds the
                     ' position the panel was dropped at.
-                    SendMessage(Me.Handle.ToInt32, &HA1, 2, 0)
+                    SendMessage(Me.Handle.ToInt32, WM_NCLBUTTONDOWN, HTCAPTION, 0)
                     SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Left", CStr(Me.Left))
                     SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Top", CStr(Me.Top))
                     Application.DoEvents()
@@ -2177,7 +2173,7 @@ Imports SpeechLib, Microsoft.Win32
         ' A disabled or pressed image button forwards the press to the form handler. The panel can
         ' then still be dragged by it, or a right click brings up the opacity prompt.
         If strSayAllState = "disabled" Or strSayAllState = "pressed" Then
-            frmMain_MouseDown(pbxSayAll, e)
+            frmPanel_MouseDown(pbxSayAll, e)
             Exit Sub
         End If
         ' Only a ready button reacts. blnSayAll records which of the two speak buttons started
@@ -2190,7 +2186,7 @@ Imports SpeechLib, Microsoft.Win32
 
     Private Sub pbxSaySel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbxSaySel.MouseDown
         If strSaySelState = "disabled" Or strSaySelState = "pressed" Then
-            frmMain_MouseDown(pbxSaySel, e)
+            frmPanel_MouseDown(pbxSaySel, e)
             Exit Sub
         End If
         If strSaySelState <> "ready" Then Exit Sub
@@ -2201,7 +2197,7 @@ Imports SpeechLib, Microsoft.Win32
 
     Private Sub pbxSkip_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbxSkip.MouseDown
         If strSkipState = "disabled" Then
-            frmMain_MouseDown(pbxSkip, e)
+            frmPanel_MouseDown(pbxSkip, e)
             Exit Sub
         End If
         If strSkipState <> "ready" Then Exit Sub
@@ -2213,7 +2209,7 @@ Imports SpeechLib, Microsoft.Win32
 
     Private Sub pbxPause_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbxPause.MouseDown
         If strPauseState = "disabled" Then
-            frmMain_MouseDown(pbxPause, e)
+            frmPanel_MouseDown(pbxPause, e)
             Exit Sub
         End If
         ' After the check above, a paused button in the "pressed" state still gets here, so
@@ -2224,7 +2220,7 @@ Imports SpeechLib, Microsoft.Win32
 
     Private Sub pbxStop_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbxStop.MouseDown
         If strStopState = "disabled" Then
-            frmMain_MouseDown(pbxStop, e)
+            frmPanel_MouseDown(pbxStop, e)
             Exit Sub
         End If
         If strStopState <> "ready" Then Exit Sub
@@ -2263,7 +2259,7 @@ Imports SpeechLib, Microsoft.Win32
     Private Sub pbxSettings_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbxSettings.MouseDown
         'Processing of the Settings button click
         If strSettingsState = "disabled" Then
-            frmMain_MouseDown(pbxSettings, e)
+            frmPanel_MouseDown(pbxSettings, e)
             Exit Sub
         End If
         ' The form is hidden while size, background and transparency key change, and shown again
