@@ -100,7 +100,7 @@ Public Class PanelTests
         Wait(AddressOf Speaking)
         Run(Sub() CType(Field(panel, "Voice"), SpeechLib.SpVoice).Speak(Nothing, SpeechLib.SpeechVoiceSpeakFlags.SVSFPurgeBeforeSpeak))
         Wait(Function() Not CBool(Field(panel, "blnGoOn")), 10)
-        Assert.Equal(100000, CInt(Field(panel, "dblSelectionStart")))
+        Assert.Equal(100000, CInt(Field(panel, "intSelectionStart")))
         Assert.Equal(19999, CStr(Field(panel, "strMainText")).Length)
     End Sub
 

@@ -51,7 +51,7 @@ Imports SpeechLib, Microsoft.Win32
     Dim blnSAPI4Resetting As Boolean = False
 
     'Where does the spoken text start in the document?
-    Dim dblSelectionStart As Integer = 0
+    Dim intSelectionStart As Integer = 0
 
     ' Used to fill Format combo box with appropriate values
     Dim strFormat(36) As SpeechLib.SpeechAudioFormatType, intIndex As Integer = 0
@@ -592,15 +592,15 @@ Imports SpeechLib, Microsoft.Win32
 
             'Exit if the document changed
             If strCurDoc <> WordGlobal_definst.ActiveDocument.FullName Then Exit Sub
-            ' Pos counts characters inside the spoken string, so dblSelectionStart is added to
+            ' Pos counts characters inside the spoken string, so intSelectionStart is added to
             ' turn it into a document position. Example: speech began at document offset 1200 and
             ' the word is at Pos 35, so Start moves to 1235. Moving Start past the old End also
             ' moves End there, which leaves a collapsed selection unless KeepTrack extends it.
-            WordGlobal_definst.Selection.Start = Pos + dblSelectionStart
+            WordGlobal_definst.Selection.Start = Pos + intSelectionStart
             If chkAutoScroll.Checked Then WordGlobal_definst.Selection.GoTo(Microsoft.Office.Interop.Word.WdUnits.wdLine)
             ' Example: Pos 35, Length 6 and start offset 1200 keep characters 1235..1241 selected
             ' as the word being read.
-            If chkKeepTrack.Checked Then WordGlobal_definst.Selection.End = Pos + Length + dblSelectionStart
+            If chkKeepTrack.Checked Then WordGlobal_definst.Selection.End = Pos + Length + intSelectionStart
         Catch ex As Exception
             ErrorHandler(ex, "Ошибка отметки читаемого текста (SAPI 5)")
         End Try
@@ -1083,21 +1083,21 @@ Imports SpeechLib, Microsoft.Win32
             ' and stop moving the selection.
             strCurDoc = WordGlobal_definst.ActiveDocument.FullName
             If chkFromCursor.Checked Then
-                dblSelectionStart = WordGlobal_definst.Selection.Start
+                intSelectionStart = WordGlobal_definst.Selection.Start
             ElseIf blnGoOn Then
                 ' A further chunk starts where the previous one ended.
-                dblSelectionStart += strMainText.Length
-                WordGlobal_definst.Selection.Start = dblSelectionStart
+                intSelectionStart += strMainText.Length
+                WordGlobal_definst.Selection.Start = intSelectionStart
             Else
                 ' With reading from the cursor off, reading starts at the top of the document.
                 WordGlobal_definst.Selection.Start = 0
-                dblSelectionStart = 0
+                intSelectionStart = 0
             End If
             WordGlobal_definst.Selection.End = WordGlobal_definst.Selection.Start + 100000
             strMainText = WordGlobal_definst.Selection.Text
             ' Collapsing back to the start point leaves the cursor where reading began; the word
             ' events then move it.
-            WordGlobal_definst.Selection.End = dblSelectionStart
+            WordGlobal_definst.Selection.End = intSelectionStart
             Application.DoEvents()
 
             ' Each call reads at most 100000 characters. A chunk of full length means more text
@@ -1191,10 +1191,10 @@ Imports SpeechLib, Microsoft.Win32
 
             strCurDoc = WordGlobal_definst.ActiveDocument.FullName
             strMainText = WordGlobal_definst.Selection.Text
-            dblSelectionStart = WordGlobal_definst.Selection.Start
+            intSelectionStart = WordGlobal_definst.Selection.Start
             ' The selection is collapsed to its start so the word events can move and extend it
             ' from there.
-            WordGlobal_definst.Selection.End = dblSelectionStart
+            WordGlobal_definst.Selection.End = intSelectionStart
             Application.DoEvents()
 
             Select Case intSAPI
@@ -1636,7 +1636,7 @@ Imports SpeechLib, Microsoft.Win32
             'Exit if the document changed
             If strCurDoc <> WordGlobal_definst.ActiveDocument.FullName Then Exit Sub
             'mark the word as the one read
-            WordGlobal_definst.Selection.Start = (V4.LastWordPosition \ 2) + dblSelectionStart
+            WordGlobal_definst.Selection.Start = (V4.LastWordPosition \ 2) + intSelectionStart
 
             If chkAutoScroll.CheckState = CheckState.Checked Then WordGlobal_definst.Selection.GoTo(Microsoft.Office.Interop.Word.WdUnits.wdLine)
             ' Unlike SAPI 5, the highlight here is one Word word from the new start, not a length
