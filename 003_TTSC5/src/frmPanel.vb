@@ -699,13 +699,14 @@ Imports SpeechLib, Microsoft.Win32
         'Как только задан порядок ON_OFF, всё работает
         If Not chkAllowXML.Checked Then
             ' Each branch clears one bit before it sets the other, so after this handler exactly
-            ' one of 8 and 16 is set in m_speakFlags. Unlike the other option handlers this one
-            ' has no blnWorking check, so the start-up check state already reaches the flags.
-            m_speakFlags = m_speakFlags And (Not 8)
-            m_speakFlags = m_speakFlags Or 16
+            ' one of SVSFIsXML and SVSFIsNotXML is set in m_speakFlags. Unlike the other option
+            ' handlers this one has no blnWorking check, so the start-up check state already
+            ' reaches the flags.
+            m_speakFlags = m_speakFlags And (Not SpeechVoiceSpeakFlags.SVSFIsXML)
+            m_speakFlags = m_speakFlags Or SpeechVoiceSpeakFlags.SVSFIsNotXML
         Else
-            m_speakFlags = m_speakFlags And (Not 16)
-            m_speakFlags = m_speakFlags Or 8
+            m_speakFlags = m_speakFlags And (Not SpeechVoiceSpeakFlags.SVSFIsNotXML)
+            m_speakFlags = m_speakFlags Or SpeechVoiceSpeakFlags.SVSFIsXML
         End If
 
         SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "AllowXML", CStr(chkAllowXML.Checked))
