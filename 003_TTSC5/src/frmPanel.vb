@@ -261,9 +261,9 @@ Imports SpeechLib, Microsoft.Win32
             cbOutput.SelectedIndex = CInt(GetSetting(strApp, "Settings", "AudioOutputDevice", "0"))
         End If
         cbSAPI5.SelectedIndex = CInt(GetSetting(strApp, "Settings", "Voice", "0"))
-        trbRate.Value = CInt(GetSetting(strApp, "Settings", "Rate", CStr(0)))
+        trbRate.Value = CInt(GetSetting(strApp, "Settings", "Rate", "0"))
         Voice.Rate = trbRate.Value
-        trbVolume.Value = CInt(GetSetting(strApp, "Settings", "Volume", CStr(100)))
+        trbVolume.Value = CInt(GetSetting(strApp, "Settings", "Volume", "100"))
         Voice.Volume = trbVolume.Value
     End Sub
 
@@ -402,7 +402,7 @@ Imports SpeechLib, Microsoft.Win32
                     ' are raised to 0.3 on the next line, and Form.Opacity itself caps values
                     ' above 1 at 1. Text that CInt cannot convert, including the empty string
                     ' returned on Cancel, throws and leaves the opacity unchanged.
-                    Me.Opacity = Int(CInt(InputBox("Введите прозрачность [30..100%]", , Me.Opacity * 100))) / 100
+                    Me.Opacity = CInt(InputBox("Введите прозрачность [30..100%]", , Me.Opacity * 100)) / 100
                     If Me.Opacity < 0.3 Then Me.Opacity = 0.3
                     SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Opacity", Me.Opacity.ToString)
                 Catch excc As Exception
@@ -495,12 +495,12 @@ Imports SpeechLib, Microsoft.Win32
             ' have been read.
             blnSAPI4Resetting = True
             ' The engine is addressed by SelectedIndex + 1, so combo index 0 selects engine 1.
-            V4.Select((cbSAPI4.SelectedIndex + 1))
+            V4.Select(cbSAPI4.SelectedIndex + 1)
             Application.DoEvents()
             V4.AudioReset()
             Application.DoEvents()
             V4.Speak("1")
-            V4.Select((cbSAPI4.SelectedIndex + 1))
+            V4.Select(cbSAPI4.SelectedIndex + 1)
             V4.Speak(" ")
             Application.DoEvents()
             'Determine SAPI 4 voice characteristics
@@ -781,7 +781,7 @@ Imports SpeechLib, Microsoft.Win32
             trbRate.SmallChange = trbRate.LargeChange \ 2
             tbxRate.Text = V4.Speed.ToString
 
-            SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "UseSAPI5", CStr(False))
+            SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "UseSAPI5", "False")
             Application.DoEvents()
         End If
 
@@ -810,7 +810,7 @@ Imports SpeechLib, Microsoft.Win32
             ' range such as 50..300.
             trbRate.Maximum = 10
             trbRate.Minimum = -10
-            trbRate.Value = CInt(GetSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Rate", CStr(0)))
+            trbRate.Value = CInt(GetSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Rate", "0"))
             trbRate.TickFrequency = 1
             trbRate.LargeChange = 1
             trbRate.SmallChange = 1
@@ -824,11 +824,11 @@ Imports SpeechLib, Microsoft.Win32
             trbVolume.TickFrequency = 5
             trbVolume.LargeChange = 10
             trbVolume.SmallChange = 10
-            trbVolume.Value = CInt(GetSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Volume", CStr(100)))
+            trbVolume.Value = CInt(GetSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Volume", "100"))
             Voice.Volume = trbVolume.Value
             tbxVolume.Text = trbVolume.Value.ToString
 
-            SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "UseSAPI5", CStr(True))
+            SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "UseSAPI5", "True")
             Application.DoEvents()
         End If
         SetState()
@@ -1032,16 +1032,16 @@ Imports SpeechLib, Microsoft.Win32
 
     Private Sub Voice_VoiceChange(ByVal StreamNum As Integer, ByVal StreamPos As Object, ByVal Token As SpeechLib.SpObjectToken)
         'Теперь при старте программы совпадение будет устанавливаться в процедуре SAPI5_Start
-        Dim name As Integer
+        Dim intI As Integer
         ' Voices are matched by their description text; with no match the combo is left unchanged.
-        For name = 0 To cbSAPI5.Items.Count - 1
-            If cbSAPI5.Items.Item(name).ToString = Token.GetDescription(0).ToString Then
+        For intI = 0 To cbSAPI5.Items.Count - 1
+            If cbSAPI5.Items.Item(intI).ToString = Token.GetDescription(0) Then
                 ' Setting SelectedIndex raises cbSAPI5_SelectedIndexChanged, which assigns the
                 ' same voice again and stores its index.
-                cbSAPI5.SelectedIndex = name
+                cbSAPI5.SelectedIndex = intI
                 Exit For
             End If
-        Next name
+        Next intI
     End Sub
 
     Private Sub btnSayAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSayAll.Click
@@ -1270,23 +1270,20 @@ Imports SpeechLib, Microsoft.Win32
             SaveSelToWav.DefaultExt = "wav"
             SaveSelToWav.OverwritePrompt = True
             SaveSelToWav.InitialDirectory = WordGlobal_definst.ActiveDocument.Path
-            Dim intLen As Integer = Len(WordGlobal_definst.ActiveDocument.Name.ToString), intPos As Integer = intLen
-            intPos = InStr(1, WordGlobal_definst.ActiveDocument.Name.ToString, ".") - 1
+            Dim intPos As Integer = InStr(1, WordGlobal_definst.ActiveDocument.Name, ".") - 1
             ' InStr returns 0 when there is no dot, which makes intPos -1, and a name that starts
             ' with a dot gives 0. In both cases the full document name is used.
             If intPos <= 0 Then
-                SaveSelToWav.FileName = WordGlobal_definst.ActiveDocument.Name.ToString
+                SaveSelToWav.FileName = WordGlobal_definst.ActiveDocument.Name
             Else
-                ' intLen - (intLen - intPos) equals intPos, so the suggested name is the document
-                ' name up to its first dot. Example: "Report.v2.docx" gives intPos 6 and the name
-                ' "Report".
-                SaveSelToWav.FileName = Mid(WordGlobal_definst.ActiveDocument.Name.ToString, 1, intLen - (intLen - intPos))
+                ' The suggested name is the document name up to its first dot. Example:
+                ' "Report.v2.docx" gives intPos 6 and the name "Report".
+                SaveSelToWav.FileName = Mid(WordGlobal_definst.ActiveDocument.Name, 1, intPos)
             End If
-            Dim strResult As String = (SaveSelToWav.ShowDialog(Me)).ToString
-            ' The result is compared as text; any result other than Cancel continues.
-            If strResult = DialogResult.Cancel.ToString Then Exit Sub
+            ' Any result other than Cancel continues.
+            If SaveSelToWav.ShowDialog(Me) = DialogResult.Cancel Then Exit Sub
             'Set File Name through DialogBox
-            strResult = SaveSelToWav.FileName
+            Dim strFileName As String = SaveSelToWav.FileName
             Cursor.Current = Cursors.WaitCursor
             Select Case intSAPI
                 Case 4
@@ -1316,7 +1313,7 @@ Imports SpeechLib, Microsoft.Win32
                     Stream.Format.Type = strFormat(cbFormat.SelectedIndex)
                     ' The format is set on the file stream before Open, so the wave file is
                     ' created in the format chosen in cbFormat.
-                    Stream.Open(strResult, SpeechStreamFileMode.SSFMCreateForWrite, False)
+                    Stream.Open(strFileName, SpeechStreamFileMode.SSFMCreateForWrite, False)
 
                     'perform audio to wav file here
                     Voice.AllowAudioOutputFormatChangesOnNextSet = False
@@ -1526,7 +1523,7 @@ Imports SpeechLib, Microsoft.Win32
         If blnSAPI4Present Then
             ' The stored engine choice is read only when a SAPI 4 engine is present; otherwise
             ' SAPI 5 is forced. The default is SAPI 5.
-            Select Case CBool(GetSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "UseSAPI5", CStr(True)))
+            Select Case CBool(GetSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "UseSAPI5", "True"))
                 Case False
                     rbSAPI4.Checked = True
                 Case True
@@ -1595,8 +1592,6 @@ Imports SpeechLib, Microsoft.Win32
                     btnStop_Click(btnStop, System.EventArgs.Empty)
             End Select
         End If
-        Exit Sub
-
     End Sub
 
     Private Sub cbSAPI5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbSAPI5.SelectedIndexChanged
@@ -2019,7 +2014,7 @@ Imports SpeechLib, Microsoft.Win32
                     Me.SetFlat(FlatStyle.Standard, System.ComponentModel.TypeDescriptor.GetConverter(GetType(Color)).ConvertFromString("Transparent"))
 
                     'Здесь задаём - отображать только панель контролов or whole thing
-                    Select Case CBool(blnShowingSettings)
+                    Select Case blnShowingSettings
                         Case False
                             Me.Width = intControlPanelWidth
                             Me.Height = intControlPanelHeight
