@@ -354,7 +354,7 @@ Public Class PanelTests
         Run(Sub() Raise(f, "pbxLogo_Click", f.pbxLogo, EventArgs.Empty))
         Wait(Function() Opened.Contains("http://www.program-site.example/ttsc/"), 10)
         f = About()
-        Run(Sub() Raise(f, "LinkLabel1_LinkClicked", f.llblMail, New LinkLabelLinkClickedEventArgs(Nothing)))
+        Run(Sub() Raise(f, "llblMail_LinkClicked", f.llblMail, New LinkLabelLinkClickedEventArgs(Nothing)))
         Wait(Function() Opened.Contains("mailto:support@program-site.example"), 10)
     End Sub
 

@@ -13,7 +13,7 @@ Public Class frmAbout
         Timer.Enabled = True
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, _
+    Private Sub llblMail_LinkClicked(ByVal sender As System.Object, _
                                        ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) _
                                        Handles llblMail.LinkClicked
         llblMail.LinkVisited = True
