@@ -63,12 +63,12 @@ Public Class EditorTests
     Public Sub Test_SpeaksAPronunciationAndNothingWhenEmpty()
         Run(Sub()
                 editor.txtText.Text = ""
-                editor.Button2.PerformClick()
+                editor.btnTest.PerformClick()
             End Sub)
         Assert.Equal(" Nothing to test", Status())
         Run(Sub()
                 editor.txtText.Text = "h @ l oU 1"
-                editor.Button2.PerformClick()
+                editor.btnTest.PerformClick()
             End Sub)
         Assert.Equal(" Nothing to test", Status())
     End Sub

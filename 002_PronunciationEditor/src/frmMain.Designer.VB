@@ -19,7 +19,7 @@ Partial Class frmMain
     Public WithEvents txtText As System.Windows.Forms.TextBox
     Public WithEvents SpeakItBtn As System.Windows.Forms.Button
     Public WithEvents TextField As System.Windows.Forms.TextBox
-    Public WithEvents Button2 As System.Windows.Forms.Button
+    Public WithEvents btnTest As System.Windows.Forms.Button
     Friend WithEvents TypeCB As System.Windows.Forms.ComboBox
     Public WithEvents tbxPhonemes As System.Windows.Forms.TextBox
     Public WithEvents tbxSpelling As System.Windows.Forms.TextBox
@@ -51,7 +51,7 @@ Partial Class frmMain
         Me.SpeakItBtn = New System.Windows.Forms.Button
         Me.TextField = New System.Windows.Forms.TextBox
         Me.btnAdd = New System.Windows.Forms.Button
-        Me.Button2 = New System.Windows.Forms.Button
+        Me.btnTest = New System.Windows.Forms.Button
         Me.btnExit = New System.Windows.Forms.Button
         Me.btnDel = New System.Windows.Forms.Button
         Me.TypeCB = New System.Windows.Forms.ComboBox
@@ -138,19 +138,19 @@ Partial Class frmMain
         Me.btnAdd.Text = "Add"
         Me.ToolTip1.SetToolTip(Me.btnAdd, "Add pronunciation")
         '
-        'Button2
+        'btnTest
         '
-        Me.Button2.BackColor = System.Drawing.SystemColors.Control
-        Me.Button2.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Button2.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.Button2.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.Button2.Location = New System.Drawing.Point(192, 112)
-        Me.Button2.Name = "Button2"
-        Me.Button2.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.Button2.Size = New System.Drawing.Size(145, 41)
-        Me.Button2.TabIndex = 4
-        Me.Button2.Text = "Test"
-        Me.ToolTip1.SetToolTip(Me.Button2, "Test pronunciation")
+        Me.btnTest.BackColor = System.Drawing.SystemColors.Control
+        Me.btnTest.Cursor = System.Windows.Forms.Cursors.Default
+        Me.btnTest.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.btnTest.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.btnTest.Location = New System.Drawing.Point(192, 112)
+        Me.btnTest.Name = "btnTest"
+        Me.btnTest.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.btnTest.Size = New System.Drawing.Size(145, 41)
+        Me.btnTest.TabIndex = 4
+        Me.btnTest.Text = "Test"
+        Me.ToolTip1.SetToolTip(Me.btnTest, "Test pronunciation")
         '
         'btnExit
         '
@@ -426,7 +426,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.TypeCB)
         Me.Controls.Add(Me.btnDel)
         Me.Controls.Add(Me.btnExit)
-        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.btnTest)
         Me.Controls.Add(Me.btnAdd)
         Me.Controls.Add(Me.SpeakItBtn)
         Me.Cursor = System.Windows.Forms.Cursors.Default

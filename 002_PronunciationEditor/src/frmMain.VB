@@ -56,18 +56,16 @@ Friend Class frmMain
         Me.Hide()
         Try
             Voice = New SpeechLib.SpVoice
-            Token = New SpeechLib.SpObjectToken
-
             Token = Voice.Voice
-            If InStr(LCase(Token.GetDescription(0).ToString), "microsoft") = 0 And InStr(Token.GetDescription(0).ToString, "ATT") = 0 Then
+            If InStr(LCase(Token.GetDescription(0)), "microsoft") = 0 And InStr(Token.GetDescription(0), "ATT") = 0 Then
                 Me.Show()
                 Application.DoEvents()
-                MsgBox("The default TTS engine is " & Token.GetDescription(0).ToString & vbNewLine & vbNewLine & "Only Microsoft or AT&T TTS engines are supported by this program" & vbNewLine & vbNewLine & "To use this program please go to 'Control panel' -> 'Speech' and change the default TTS engine to one of the Microsofts' or AT&Ts'" & vbNewLine & vbNewLine & "Shutting down", MsgBoxStyle.Critical)
+                MsgBox("The default TTS engine is " & Token.GetDescription(0) & vbNewLine & vbNewLine & "Only Microsoft or AT&T TTS engines are supported by this program" & vbNewLine & vbNewLine & "To use this program please go to 'Control panel' -> 'Speech' and change the default TTS engine to one of the Microsofts' or AT&Ts'" & vbNewLine & vbNewLine & "Shutting down", MsgBoxStyle.Critical)
                 End
             End If
 
-            If InStr(Token.GetDescription(0).ToString, "ATT") = 1 Then blnATT = True
-            If InStr(LCase(Token.GetDescription(0).ToString), "anna") <> 0 And InStr(LCase(Token.GetDescription(0).ToString), "microsoft") <> 0 Then blnAnna = True
+            If InStr(Token.GetDescription(0), "ATT") = 1 Then blnATT = True
+            If InStr(LCase(Token.GetDescription(0)), "anna") <> 0 And InStr(LCase(Token.GetDescription(0)), "microsoft") <> 0 Then blnAnna = True
             intTypeCB(0) = SpeechLib.SpeechPartOfSpeech.SPPS_Unknown
             intTypeCB(1) = SpeechLib.SpeechPartOfSpeech.SPPS_Function
             intTypeCB(2) = SpeechLib.SpeechPartOfSpeech.SPPS_Interjection
@@ -166,7 +164,7 @@ Friend Class frmMain
         End Try
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub btnTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTest.Click
         Dim strQuote As String = ChrW(34)
         Try
             If txtText.Text <> "" Then
@@ -199,7 +197,6 @@ Friend Class frmMain
     End Sub
 
     Private Sub btnDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDel.Click
-        Dim blnPresentInLex As Boolean = True
         Dim blnError As Boolean = False
         Try
             If tbxSpelling.Text = "" Then
@@ -217,7 +214,7 @@ Friend Class frmMain
         Save()
         If blnError = False Then
             Status.Text = " Word was removed from lexicon and database"
-        ElseIf blnError = blnPresentInLex Then
+        Else
             Beep()
             Status.Text = " Word was not present in lexicon. Removed from database"
         End If
