@@ -19,7 +19,7 @@ Partial Public Class Connect
     Private ds As New DataSet("BookMarks")
     Private blnAtLeastOneDocOpened As Boolean = False
     Const strTTSC513 As String = "TTSC 5.13"
-    Private Sub Connect_Disconnect(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnBeginShutdown
+    Private Sub Connect_BeginShutdown(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnBeginShutdown
         ' GetSetting reads the per-user VB program settings. Without AssemblyPath the add-in
         ' does nothing at shutdown.
         If GetSetting(strTTSC513, "Settings", "AssemblyPath", "") = "" Then Exit Sub
@@ -60,10 +60,9 @@ Partial Public Class Connect
         If CBool(GetSetting(strTTSC513, "Settings", "AutoLoadUnload", "False")) = False Then Exit Sub
 
         'Выгружаем TTSC
-        Dim ps, psOrig As Process
+        Dim ps As Process
         Dim aProcesses() As System.Diagnostics.Process
         Try
-            psOrig = New Process
             aProcesses = System.Diagnostics.Process.GetProcesses()
             For Each ps In aProcesses
                 ' ProcessName has no ".exe" extension. Every process with this name is killed,
@@ -223,7 +222,7 @@ Partial Public Class Connect
         Try
             Dim pinfo As New ProcessStartInfo(GetSetting(strTTSC513, "Settings", "AssemblyExePath", ""))
             pinfo.WindowStyle = ProcessWindowStyle.Normal
-            Dim pFRX As Process = Process.Start(pinfo)
+            Process.Start(pinfo)
             blnAtLeastOneDocOpened = True
             System.Windows.Forms.Application.DoEvents()
         Catch exp
