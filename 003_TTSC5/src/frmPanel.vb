@@ -720,12 +720,12 @@ Imports SpeechLib, Microsoft.Win32
     End Sub
 
     ''' <summary>
-    ''' cond takes a CheckState value. 0 (Unchecked) clears the flag and anything else sets it, so
-    ''' Indeterminate counts as on. Example: base 24 and flag 16 give 8 when cond is 0, and stay 24
-    ''' otherwise.
+    ''' cond takes a CheckState value. Unchecked clears the flag and anything else sets it, so
+    ''' Indeterminate counts as on. Example: base 24 and flag 16 give 8 when cond is Unchecked, and
+    ''' stay 24 otherwise.
     ''' </summary>
     Private Function SetOrClearFlag(ByVal cond As Integer, ByVal base As Integer, ByVal flag As Integer) As SpeechVoiceSpeakFlags
-        If cond = 0 Then
+        If cond = CheckState.Unchecked Then
             SetOrClearFlag = base And (Not flag)
         Else
             SetOrClearFlag = base Or flag
