@@ -294,7 +294,8 @@ Namespace Microsoft.Office.Interop.Word
             Dim length As Integer = DocText.Length
             _start = Math.Max(0, Math.Min(s, length))
             _end = Math.Max(0, Math.Min(e, length))
-            _box.Select(ToBox(_start), ToBox(_end) - ToBox(_start))
+            Dim boxStart As Integer = ToBox(_start)
+            _box.Select(boxStart, ToBox(_end) - boxStart)
         End Sub
 
         Public Property Start As Integer
